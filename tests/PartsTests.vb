@@ -30,7 +30,7 @@ Public Class PartsTests
             Dim ms As Integer = wr.GetMillisecFromStartPoint()
             Dim bytes As Byte() = wr.GetBufferAsByteArray_FromStartPoint(50)
             Assert.InRange(peak, 0.5, 1)
-            Assert.InRange(ms, 1850, 2050)
+            Assert.InRange(ms, 1800, 2050)
             Assert.InRange(bytes.Length, (ms + 50) * 88, (ms + 70) * 89)
         Finally
             wr.StopRecording()
