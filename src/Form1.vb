@@ -169,6 +169,7 @@ Public Class Form1
         If gbox.Width <= 0 Or gbox.Height <= 0 Then Return
         Dim brush = New Drawing2D.LinearGradientBrush(rect, Color.FromArgb(60, 255, 255, 255), Color.FromArgb(40, 0, 0, 0), Drawing2D.LinearGradientMode.Vertical)
         e.Graphics.FillRectangle(brush, rect)
+        brush.Dispose()
 
         ' paint button UP
         Dim solidBrush = New SolidBrush(gbox.BackColor)
@@ -180,6 +181,7 @@ Public Class Form1
             e.Graphics.FillRectangle(solidBrush, x, 0, 16, 10)
             e.Graphics.DrawIcon(My.Resources.UP, x, 0)
         End If
+        solidBrush.Dispose()
     End Sub
 
     ' ===========================================================================================================
@@ -295,10 +297,12 @@ Public Class Form1
 
                         GSR.GoogleSpeechRecogFromByteArray(WaveBytes)
                         ' While Working is True, no further request starts and no transcript is
-                        ' read. Clearing ValidAudio returns to waiting for a new onset.
+                        ' read.
                         GSR.Working = True
-                        ValidAudio = False
                     End If
+                    ' Clearing ValidAudio returns to waiting for a new onset, whether the phrase was
+                    ' sent or not.
+                    ValidAudio = False
                 End If
             End If
         Else

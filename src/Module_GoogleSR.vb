@@ -12,6 +12,7 @@ Module Module_GoogleSR
             Dim audio As MemoryStream = New MemoryStream
             audio.SetLength(audioReq.Length)
             audioReq.Read(audio.GetBuffer, 0, audioReq.Length)
+            audioReq.Close()
             Dim audiobytes As Byte() = audio.GetBuffer
 
             '' Prepare the query string and request
@@ -44,7 +45,7 @@ Module Module_GoogleSR
                 Dim gReader As StreamReader = New StreamReader(gResponse.GetResponseStream)
                 Form1.Label1.Text = gReader.ReadToEnd
             End If
-            audioReq.Close()
+            gResponse.Close()
 
         Catch ex As Exception
             ' A missing file, network failure or HTTP error shows its message instead of

@@ -102,17 +102,21 @@ Public Class Form1Tests
     End Sub
 
     ' Job 6: the chosen keyword sets which phrase lengths are sent: this phrase is too long for
-    ' MY FRIEND (570-1950 ms) and is sent for MY DEAR FRIEND (720-2700 ms).
+    ' MY FRIEND (570-1950 ms), and the phrase after it is still sent; it is sent for MY DEAR FRIEND (720-2700 ms).
     <Fact> Sub KeywordSetsWhichPhraseLengthsAreSent()
-        SetInputs(Speech("my dear friend how are you doing today", "long"))
+        Dim both As String = IO.Path.Combine(IO.Path.GetTempPath(), "both.wav")
+        Run("sox", Speech("my dear friend how are you doing today", "long") & " " & Speech("my friend", "friend") & " " & both)
+        SetInputs(both)
         Dim f As Form1 = OpenForm1()
         Try
             WaitFor(Function() False, 4)
             Assert.EndsWith("(570-1950)", f.Txt_DebugInfo.Text)
             Assert.Equal("", f.Label1.Text)
+            Assert.True(WaitFor(Function() f.Label1.Text = "my friend "))
         Finally
             f.Close()
         End Try
+        SetInputs(IO.Path.Combine(IO.Path.GetTempPath(), "long.wav"))
         f = OpenForm1()
         Try
             f.cbKeywords.SelectedIndex = 0
