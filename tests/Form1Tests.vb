@@ -105,7 +105,8 @@ Public Class Form1Tests
     ' MY FRIEND (570-1950 ms), and the phrase after it is still sent; it is sent for MY DEAR FRIEND (720-2700 ms).
     <Fact> Sub KeywordSetsWhichPhraseLengthsAreSent()
         Dim both As String = IO.Path.Combine(IO.Path.GetTempPath(), "both.wav")
-        Run("sox", Speech("my dear friend how are you doing today", "long") & " " & Speech("my friend", "friend") & " " & both)
+        Dim longPhrase As String = Speech("my dear friend how are you doing today", "long")
+        Run("sox", longPhrase & " " & Speech("my friend", "friend") & " " & both)
         SetInputs(both)
         Dim f As Form1 = OpenForm1()
         Try
@@ -116,7 +117,7 @@ Public Class Form1Tests
         Finally
             f.Close()
         End Try
-        SetInputs(IO.Path.Combine(IO.Path.GetTempPath(), "long.wav"))
+        SetInputs(longPhrase)
         f = OpenForm1()
         Try
             f.cbKeywords.SelectedIndex = 0
