@@ -1,7 +1,7 @@
 Imports ValdeRix.WaveNative
 Public Class Form1
 
-    ReadOnly PanelHeight(8) As Integer ' for now only two panels usedCtrls
+    ReadOnly PanelHeight(8) As Integer ' for now only two panels used
     Dim WR As New WaveReader
     Friend SelectedAudioIn As Integer = 0
 
@@ -187,7 +187,7 @@ Public Class Form1
     ' ===========================================================================================================
     '   CONTROLS / DEBUG INFO
     ' ===========================================================================================================
-    Private Sub Chk_ControlsTest1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Chk_ControlsStart.Click
+    Private Sub Chk_ControlsStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Chk_ControlsStart.Click
         Label1.Text = ""
         RecognitionEnabled = True
     End Sub
